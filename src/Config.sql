@@ -1,0 +1,4 @@
+CREATE TABLE XinXi (BianHao TEXT, CHanPin TEXT, MoKuai TEXT, RiQi TEXT, MingCHeng TEXT, SHuoMing TEXT, LeiXing TEXT, XingZHi TEXT, ZHuCe TEXT, BanBen TEXT, CHanPinLei TEXT, ZHuCeRiQi TEXT, GongSiMingCHeng TEXT, GongSiLOGO TEXT, GongSiLianXiRen TEXT, GongSiDianHua TEXT, GongSiSHouJi TEXT, GongSiYouXiang TEXT, GongSiWangZHi TEXT, GongSiDiZHi TEXT, GongSiCHuanZHen TEXT, GongSiTouSu TEXT, DBServer TEXT, DBUser TEXT, DBPass TEXT, ZHangTao TEXT, NianDu TEXT, XianSHi TEXT, Pic0 TEXT, Pic1 TEXT, Pic2 TEXT, Pic3 TEXT);
+CREATE TABLE XuanXiang (cType TEXT, cValue TEXT);
+CREATE TABLE GongNengSHu (ID INTEGER, JiBie INTEGER, UpID INTEGER, MingCHeng TEXT, MoJi TEXT, BiaoZHu TEXT, SHunXu INTEGER);
+CREATE TABLE GongNengJiLu (SHuID INTEGER, BianHao TEXT, CHanPin TEXT, MoKuai TEXT, RiQi TEXT, MingCHeng TEXT, SHuoMing TEXT, LeiXing TEXT, XingZHi TEXT, ExePath TEXT);
