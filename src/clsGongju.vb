@@ -136,7 +136,7 @@ Public Class clsGongJu
 
                     Sql = "SELECT cValue FROM XuanXiang WHERE cType = '投诉'"
                     RsOleb = DBConn.GetDROle(Sql, ConnM_Oleb)
-                    If RsOleb.Read Then DB_GongSiDianHua = Trim(RsOleb.Item("cValue").ToString)
+                    If RsOleb.Read Then DB_GongSiTouSu = Trim(RsOleb.Item("cValue").ToString)
                     RsOleb.Close()
 
                     Sql = "SELECT cValue FROM XuanXiang WHERE cType = '手机'"
