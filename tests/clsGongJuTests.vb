@@ -12,4 +12,11 @@ Public Class clsGongJuTests
             Assert.Equal(Refusal(1), GongJu.ErrMsg)
         Next
     End Sub
+
+    <Fact>
+    Public Sub GetJiaMiRightRefusesAWrongCodeAndAnEmptyString()
+        Dim GongJu As New clsGongJu.clsGongJu
+        Assert.False(GongJu.GetJiaMiRight("abc", "123"))
+        Assert.False(GongJu.GetJiaMiRight("", ""))
+    End Sub
 End Class
