@@ -1,5 +1,6 @@
 '每个测试有自己的平台目录、工具目录和注册表值；注册表只有一个，所以这些测试在一个类里依次运行
 Public Class PingTaiZHuCeTests
+    Implements IDisposable
     Private ReadOnly Folder As String = IO.Path.GetTempPath() & IO.Path.GetRandomFileName() & "/"
     Private ReadOnly ExeFile As String = Folder & "tool/Tool.exe"
     Private ReadOnly ToolDB As String = Folder & "tool/bin/Config.TST"
@@ -9,6 +10,10 @@ Public Class PingTaiZHuCeTests
     Public Sub New()
         PingTai.Install(Folder & "pingtai/")
         PingTai.Tool(Folder & "tool/", "GJ001", "报表", "2026-12-01", PingTai.BanBen)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(Folder, True)
     End Sub
 
     Private Function Value(ByVal DBFile As String, ByVal Sql As String) As String
