@@ -37,19 +37,23 @@ Namespace System.Data.OleDb
         End Sub
 
         Public Function ExecuteReader() As OleDbDataReader
-            Return New OleDbDataReader(Cmd.ExecuteReader)
+            Return New OleDbDataReader(Cmd)
         End Function
 
         Public Function ExecuteNonQuery() As Integer
-            Return Cmd.ExecuteNonQuery
+            Using Cmd
+                Return Cmd.ExecuteNonQuery
+            End Using
         End Function
     End Class
 
     Public Class OleDbDataReader
+        Private Cmd As Mono.Data.Sqlite.SqliteCommand
         Private Reader As Mono.Data.Sqlite.SqliteDataReader
 
-        Friend Sub New(ByVal SqliteReader As Mono.Data.Sqlite.SqliteDataReader)
-            Reader = SqliteReader
+        Friend Sub New(ByVal SqliteCmd As Mono.Data.Sqlite.SqliteCommand)
+            Cmd = SqliteCmd
+            Reader = Cmd.ExecuteReader
         End Sub
 
         Public Function Read() As Boolean
@@ -70,6 +74,7 @@ Namespace System.Data.OleDb
 
         Public Sub Close()
             Reader.Close()
+            Cmd.Dispose()
         End Sub
     End Class
 End Namespace
