@@ -77,6 +77,7 @@ Public Class clsGongJu
             RsOleb = DBConn.GetDROle(Sql, ConnM_Oleb)
 
             If RsOleb Is Nothing Then
+                ConnM_Oleb.Close()
                 Return -5
             Else
                 If RsOleb.Read Then
@@ -104,6 +105,7 @@ Public Class clsGongJu
                 Sql = "SELECT cValue FROM XuanXiang WHERE cType = '版本'"
                 RsOleb = DBConn.GetDROle(Sql, ConnM_Oleb)
                 If RsOleb Is Nothing Then
+                    ConnM_Oleb.Close()
                     Return -6
                 Else
                     If RsOleb.Read Then PT_BanBen = Trim(RsOleb.Item("cValue").ToString)
@@ -205,10 +207,12 @@ Public Class clsGongJu
 
                     If GJBianHao <> "PingTai" Then
                         If GJBianHao <> DB_GJBianHao Then
+                            ConnM_Oleb.Close()
                             Return -3
                         End If
                     End If
                     If DB_BanBen <> PT_BanBen Then
+                        ConnM_Oleb.Close()
                         Return -4
                     End If
 
@@ -257,12 +261,14 @@ Public Class clsGongJu
                         Sql = "INSERT INTO GongNengSHu(ID, JiBie, UpID, MingCHeng, MoJi, BiaoZHu) VALUES(" & SHuID.ToString & ", " & JiBie & ", " & Val(TreeID)
                         Sql = Sql & ", '" & SqlStr(DB_MingCheng) & "', '1', '" & SqlStr(DB_GJBianHao) & "')"
                         If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
+                            ConnM_Oleb.Close()
                             Return -7
                         End If
 
                         Sql = "INSERT INTO GongNengJiLu(SHuID, BianHao, CHanPin, MoKuai, RiQi, MingCHeng, SHuoMing, LeiXing, XingZHi, ExePath) VALUES("
                         Sql = Sql & SHuID & ", '" & SqlStr(DB_GJBianHao) & "', '" & SqlStr(DB_ChanPin) & "', '" & SqlStr(DB_MoKuai) & "', '" & SqlStr(DB_Riqi) & "', '" & SqlStr(DB_MingCheng) & "', '" & SqlStr(DB_SHuoMing) & "', '" & SqlStr(DB_LeiXing) & "', '" & SqlStr(DB_XingZHi) & "', '" & SqlStr(ExeFile) & "')"
                         If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
+                            ConnM_Oleb.Close()
                             Return -7
                         End If
                     Else
@@ -277,15 +283,18 @@ Public Class clsGongJu
                             Sql = "UPDATE GongNengSHu SET UpID = '" & SqlStr(TreeID) & "' WHERE BiaoZHu = '" & SqlStr(DB_GJBianHao) & "'"
 
                             If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
+                                ConnM_Oleb.Close()
                                 Return -7
                             End If
 
                             Sql = "UPDATE GongNengJiLu SET RiQi = '" & SqlStr(DB_Riqi) & "', MingCHeng = '" & SqlStr(DB_MingCheng) & "', SHuoMing = '" & SqlStr(DB_SHuoMing) & "', LeiXing = '" & SqlStr(DB_LeiXing) & "', XingZHi = '" & SqlStr(DB_XingZHi) & "', ExePath = '" & SqlStr(ExeFile) & "' WHERE BianHao = '" & SqlStr(DB_GJBianHao) & "'"
                             If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
+                                ConnM_Oleb.Close()
                                 Return -7
                             End If
                         End If
                     End If
+                    ConnM_Oleb.Close()
 
                     '更新平台置入
                     DBConn.DBName = CfgDB & SysDBName
@@ -326,7 +335,11 @@ Public Class clsGongJu
                         Sql = Sql & "', XianSHi = '" & SqlStr(DB_XianShi)
                         Sql = Sql & "', Pic0 = '" & SqlStr(DB_TuPian(0)) & "', Pic1 = '" & SqlStr(DB_TuPian(1)) & "', Pic2 = '" & SqlStr(DB_TuPian(2)) & "', Pic3 = '" & SqlStr(DB_TuPian(3)) & "'"
                     End If
-                    If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then Return -7
+                    If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
+                        ConnM_Oleb.Close()
+                        Return -7
+                    End If
+                    ConnM_Oleb.Close()
 
                     '拷贝logo文件
                     If DB_GongSiLOGO <> "" And Dir(DB_GongSiLOGO, FileAttribute.Normal) <> "" Then
