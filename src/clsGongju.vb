@@ -41,7 +41,7 @@ Public Class clsGongJu
         Dim DB_ShuJuKuYongHuMiMa As String
         Dim DB_ZHangTao As String
         Dim DB_NianDu As String
-        Dim DB_XinXiShaiXuan As String
+        Dim PT_RiQi As String
         Dim DB_XianShi As String
         Dim DB_TuPian() As String
         Dim JieTuNum As Integer
@@ -276,10 +276,10 @@ Public Class clsGongJu
                         SelfZHuCe = True
                         Sql = "SELECT RiQi FROM GongNengJiLu WHERE BianHao = '" & SqlStr(DB_GJBianHao) & "'"
                         RsOleb = DBConn.GetDROle(Sql, ConnM_Oleb)
-                        If RsOleb.Read Then DB_XinXiShaiXuan = Trim(RsOleb.Item("RiQi").ToString)
+                        If RsOleb.Read Then PT_RiQi = Trim(RsOleb.Item("RiQi").ToString)
                         RsOleb.Close()
 
-                        If DB_Riqi <> DB_XinXiShaiXuan Then
+                        If DB_Riqi <> PT_RiQi Then
                             Sql = "UPDATE GongNengSHu SET UpID = '" & SqlStr(TreeID) & "' WHERE BiaoZHu = '" & SqlStr(DB_GJBianHao) & "'"
 
                             If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
