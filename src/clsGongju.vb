@@ -199,7 +199,7 @@ Public Class clsGongJu
                     '截图文件
                     JieTuNum = DB_TuPian.GetUpperBound(0)
                     For jishu = 0 To JieTuNum
-                        Sql = "SELECT cValue FROM XuanXiang WHERE cType = '截图文件" & Trim(jishu.ToString) & "名称'"
+                        Sql = "SELECT cValue FROM XuanXiang WHERE cType = '截图文件" & jishu & "名称'"
                         RsOleb = DBConn.GetDROle(Sql, ConnM_Oleb)
                         If RsOleb.Read Then DB_TuPian(jishu) = Trim(RsOleb.Item("cValue").ToString)
                         RsOleb.Close()
@@ -258,7 +258,7 @@ Public Class clsGongJu
                         If RsOleb.Read Then SHuID = Val(RsOleb.Item("MaxID").ToString) + 1
                         RsOleb.Close()
 
-                        Sql = "INSERT INTO GongNengSHu(ID, JiBie, UpID, MingCHeng, MoJi, BiaoZHu) VALUES(" & SHuID.ToString & ", " & JiBie & ", " & Val(TreeID)
+                        Sql = "INSERT INTO GongNengSHu(ID, JiBie, UpID, MingCHeng, MoJi, BiaoZHu) VALUES(" & SHuID & ", " & JiBie & ", " & Val(TreeID)
                         Sql = Sql & ", '" & SqlStr(DB_MingCheng) & "', '1', '" & SqlStr(DB_GJBianHao) & "')"
                         If Not DBConn.ExecSQLOle(Sql, ConnM_Oleb) Then
                             ConnM_Oleb.Close()
@@ -376,7 +376,7 @@ Public Class clsGongJu
                 ErrMsg = "帐套号录入错误，必须录入三位数字。范围：001～999"
                 Return ""
             Else
-                Return "UFDATA_" & Trim(ZHangTaoHao) & "_" & Trim(NianDu)
+                Return "UFDATA_" & Trim(ZHangTaoHao) & "_" & NianDu
             End If
         End If
     End Function
