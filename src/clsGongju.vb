@@ -53,7 +53,7 @@ Public Class clsGongJu
 
         Dim clsSystemGJ As New clsSystem.clsSystem
         DBConn = New clsConn.clsConn
-        Dim ConnM_Oleb As New OleDb.OleDbConnection
+        Dim ConnM_Oleb As OleDb.OleDbConnection
         Dim RsOleb As OleDb.OleDbDataReader
         Dim Sql As String
         Dim CfgDB As String

@@ -7,9 +7,6 @@ Namespace System.Data.OleDb
         Private ConnStr As String
         Friend Conn As Mono.Data.Sqlite.SqliteConnection
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal ConnectionString As String)
             ConnStr = ConnectionString
         End Sub
